@@ -104,3 +104,27 @@ Public Class SockSendRetryEventArgs
     ''' </summary>
     Public Property SendKey As String
 End Class
+''' <summary>
+''' SockRecvEndイベントで使用するパラメーター
+''' </summary>
+Public Class SockRecvEndEventArgs
+    Inherits System.EventArgs
+    ''' <summary>
+    ''' 受信したデータ
+    ''' </summary>
+    Public Property Data As Byte()
+End Class
+''' <summary>
+''' SockErrorイベントで使用するパラメーター
+''' </summary>
+Public Class SockErrorEventArgs
+    Inherits System.EventArgs
+    ''' <summary>
+    ''' エラーの種類
+    ''' </summary>
+    Public Property Err As SockErrors
+    ''' <summary>
+    ''' 例外のメッセージ
+    ''' </summary>
+    Public Property Message As String
+End Class

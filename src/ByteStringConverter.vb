@@ -26,11 +26,11 @@ Public Class ByteStringConverter
     ''' <param name="hexString">HEX String</param>
     ''' <returns>byte Array()</returns>
     Public Shared Function HexChar2Byte(ByVal hexString As String) As Byte()
-        Dim returnBytes = New Byte(0) {}
+        Dim returnBytes = New Byte(-1) {}
         Dim i As Int64
         ' Input must have even length; a lone last character makes Substring throw.
         For i = 0 To (hexString.Length - 1) Step 2
-            ' Grows by one element per pair; the first pair fills the preallocated element.
+            ' Grows by one element per pair.
             If UBound(returnBytes) < i / 2 Then ReDim Preserve returnBytes(CInt(i / 2))
             returnBytes(CInt(i / 2)) = CByte(Convert.ToInt16(hexString.Substring(CInt(i), 2), 16))
         Next

@@ -121,7 +121,7 @@ Public Class Sock
         Dim buf(8191) As Byte
         Status = SockStatuses.Receiving
         Try
-            s.BeginReceive(buf, 0, 8192, SocketFlags.None, Sub(ar) RecvEnd(s, buf, ar), Nothing)
+            s.BeginReceive(buf, 0, buf.Length, SocketFlags.None, Sub(ar) RecvEnd(s, buf, ar), Nothing)
         Catch ex As Exception
             Fail(SockErrors.BeginRecvErr, ex.Message)
         End Try
